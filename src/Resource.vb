@@ -346,6 +346,7 @@ Public Class Resource
                 Case &H2A 'ROL  A
                 Case &H31 'AND  (ind),Y
                 Case &H35 'AND  zp,X
+                Case &H36 'ROL  zp,X
                 Case &H38 'SEC  imp 
                 Case &H41 'EOR  (ind,X)
                 Case &H45 'EOR  zp
@@ -792,7 +793,7 @@ Public Class Resource
                         Case ABSY 'ABSY
                             sb.Append(PrintAddress(iOffset + 1) & ",y")
                         Case INDR
-                            sb.Append(" $" & Read8Bit(iOffset + 2) & Read8Bit(iOffset + 1))
+                            sb.Append(" ($" & Read8Bit(iOffset + 2) & Read8Bit(iOffset + 1) & ")")
                         Case INDX
                             sb.Append(" ($" & Read8Bit(iOffset + 1) & "),x")
                         Case INDY
@@ -1054,7 +1055,7 @@ Public Class Resource
     End Function
 
     ''' <summary>
-    ''' Returns label names for addresses above $8000, comma-separated without a trailing comma, for
+    ''' Returns label names for addresses from $8000 up, comma-separated without a trailing comma, for
     ''' example "L8010,LC000". Returns an empty string when there are none.
     ''' </summary>
     Public Function GetAllLabels() As String
@@ -1062,7 +1063,7 @@ Public Class Resource
         Dim sb As New System.Text.StringBuilder
 
         For i = 0 To 65535
-            If isLabel(i) And i > &H8000 Then
+            If isLabel(i) And i >= &H8000 Then
                 sb.Append("L" & Hex(i) & ",")
             End If
         Next
