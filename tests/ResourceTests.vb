@@ -25,11 +25,12 @@ Public Class ResourceTests
 
     ''' <summary>
     ''' Reset: SEI, CLD, LDX #$FF, TXS, LDA #5, STA $2000, JSR $C020, LDA $C100,X, ROL $10,X, BNE,
-    ''' JSR $C050, JMP ($C0F0). NMI: RTI at $C070. IRQ: BEQ over a NOP to an RTS at $C080.
+    ''' JSR $C050, JMP ($C0F0) to $C060, JMP $C064. NMI: RTI at $C070. IRQ: BEQ over a NOP to an
+    ''' RTS at $C080.
     ''' </summary>
     Private Shared Function Game() As Resource
         Return Load(1, {&HC000, &H78, &HD8, &HA2, &HFF, &H9A, &HA9, 5, &H8D, 0, &H20, &H20, &H20, &HC0, &HBD, 0, &HC1, &H36, &H10, &HD0, &HFC, &H20, &H50, &HC0, &H6C, &HF0, &HC0},
-                    {&HC020, &HE8, &H60}, {&HC050, &HAD, 2, &HC1, &HCA, &H60}, {&HC060, &H4C, &H60, &HC0}, {&HC070, &H40},
+                    {&HC020, &HE8, &H60}, {&HC050, &HAD, 2, &HC1, &HCA, &H60}, {&HC060, &H4C, &H64, &HC0, 0, &H4C, &H64, &HC0}, {&HC070, &H40},
                     {&HC080, &HF0, 1, &HEA, &H60}, {&HC0F0, &H60, &HC0}, {&HC100, 1, 2, 3},
                     {&HFFFA, &H70, &HC0, 0, &HC0, &H80, &HC0})
     End Function
@@ -50,7 +51,7 @@ Public Class ResourceTests
     Public Sub Pass1TracesFromAllThreeVectors()
         Dim oResource = Game()
         Assert.True(oResource.Pass1())
-        For Each a In {&HC010, &HC012, &HC014, &HC017, &HC020, &HC050, &HC060, &HC070, &HC080, &HC082, &HC083}
+        For Each a In {&HC010, &HC012, &HC014, &HC017, &HC020, &HC050, &HC060, &HC064, &HC070, &HC080, &HC082, &HC083}
             Assert.True(oResource.isCode(a), Hex(a))
         Next
         Assert.True(oResource.isData(&HC0F0))
