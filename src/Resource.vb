@@ -828,7 +828,7 @@ Public Class Resource
                                 If isLabel(labeloffset) = True Then
                                     sb.Append("L" & Right("00" & Hex(labeloffset >> 8), 2) & Right("00" & Hex(labeloffset And &HFF), 2))
                                 Else
-                                    sb.Append("$-" & (iOffset - 2 - labeloffset))
+                                    sb.Append("$-" & (iOffset - labeloffset))
 
                                 End If
                             End If
