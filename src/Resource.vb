@@ -572,8 +572,8 @@ Public Class Resource
     ''' chosen dialect. Code is tested before data because pointer-table bytes carry both bits.
     ''' </summary>
     Public Function Disassemble() As String
-        Dim iOpsize As Integer
-        Dim iNumBytes, opmode As Integer
+        Dim iAddrMode As Integer
+        Dim iValue, opcode As Integer
         Dim sb As New System.Text.StringBuilder
         Dim sbOp As New System.Text.StringBuilder
 
@@ -634,7 +634,7 @@ Public Class Resource
                         sb.Append("L" & Int16ToHex(iOffset) & ":")
                         sb.Append(vbCrLf)
                     End If
-                    opmode = m_NESMEMORY(iOffset)
+                    opcode = m_NESMEMORY(iOffset)
 
                     sb.Append(vbTab)
 
@@ -644,7 +644,7 @@ Public Class Resource
                     If m_i68Kmode = True Then
                         'translate 6502 like 68K. simple replacement of syntax
                         Dim bOutput As Integer = 1
-                        Select Case opmode
+                        Select Case opcode
                             Case &H5
                                 'ORA  zp
                                 sb.Append("or.b $" & Hex(m_NESMEMORY(iOffset + 1)) & "(MEM),ACC")
@@ -756,27 +756,26 @@ Public Class Resource
 
                     End If
 
-                    sb.Append(mnemonicLookup(opmode))
+                    sb.Append(mnemonicLookup(opcode))
 
-                    ' This variable holds the addressing mode here, not a length. The length comes
-                    ' from oplengthLookup further down.
-                    iOpsize = opaddrmodeLookup(opmode)
+                    ' The instruction length comes from oplengthLookup further down.
+                    iAddrMode = opaddrmodeLookup(opcode)
 
-                    Select Case iOpsize
+                    Select Case iAddrMode
                         Case IMPL
                             'no mode specified, or push/pop, pha,php,pla,plp
-                            If opmode = &H40 Or opmode = &H60 Or opmode = &H4C Then
+                            If opcode = &H40 Or opcode = &H60 Or opcode = &H4C Then
                                 sb.Append(vbCrLf & ";-----------------------" & vbCrLf)
                             End If
                         Case IMMD
-                            iNumBytes = m_NESMEMORY(iOffset + 1)
+                            iValue = m_NESMEMORY(iOffset + 1)
 
                             ' Values 0 to 9 read the same in decimal and hex, so they are written
                             ' without $. For example, 9 gives "#9" and 10 gives "#$A".
-                            If iNumBytes < 10 Then
-                                sb.Append(" #" & iNumBytes.ToString)
+                            If iValue < 10 Then
+                                sb.Append(" #" & iValue.ToString)
                             Else
-                                sb.Append(" #$" & Hex(iNumBytes))
+                                sb.Append(" #$" & Hex(iValue))
                             End If
 
 
@@ -801,34 +800,34 @@ Public Class Resource
                         Case RELV
                             sb.Append(" ")
                             'relative
-                            Dim b1 As Integer
-                            Dim labeloffset As Integer
-                            b1 = m_NESMEMORY(iOffset + 1)
+                            Dim iBranchOffset As Integer
+                            Dim labelOffset As Integer
+                            iBranchOffset = m_NESMEMORY(iOffset + 1)
 
-                            If b1 < 128 Then
+                            If iBranchOffset < 128 Then
 
                                 ' The target is measured from the byte after the 2-byte branch.
-                                labeloffset = iOffset + 2 + b1
+                                labelOffset = iOffset + 2 + iBranchOffset
 
 
-                                If isLabel(labeloffset) = True Then
-                                    sb.Append("L" & Right("00" & Hex(labeloffset >> 8), 2) & Right("00" & Hex(labeloffset And &HFF), 2))
+                                If isLabel(labelOffset) = True Then
+                                    sb.Append("L" & Right("00" & Hex(labelOffset >> 8), 2) & Right("00" & Hex(labelOffset And &HFF), 2))
                                 Else
-                                    sb.Append("$" & (labeloffset - iOffset))
+                                    sb.Append("$" & (labelOffset - iOffset))
 
                                 End If
                             Else
-                                b1 = Not b1
+                                iBranchOffset = Not iBranchOffset
 
-                                b1 = b1 And &H7F
+                                iBranchOffset = iBranchOffset And &H7F
                                 ' This uses the same 255 - b arithmetic as ProcessCode, so the
                                 ' label found here matches the one set during tracing.
-                                labeloffset = iOffset - b1 + 1
+                                labelOffset = iOffset - iBranchOffset + 1
 
-                                If isLabel(labeloffset) = True Then
-                                    sb.Append("L" & Right("00" & Hex(labeloffset >> 8), 2) & Right("00" & Hex(labeloffset And &HFF), 2))
+                                If isLabel(labelOffset) = True Then
+                                    sb.Append("L" & Right("00" & Hex(labelOffset >> 8), 2) & Right("00" & Hex(labelOffset And &HFF), 2))
                                 Else
-                                    sb.Append("$-" & (iOffset - labeloffset))
+                                    sb.Append("$-" & (iOffset - labelOffset))
 
                                 End If
                             End If
@@ -836,7 +835,7 @@ Public Class Resource
                     sb.Append(vbCrLf)
                     ' The step uses the real instruction length, so the next iteration starts on
                     ' the next instruction.
-                    iOffset += oplengthLookup(opmode)
+                    iOffset += oplengthLookup(opcode)
                 End If
             ElseIf isData(iOffset) Then
 
