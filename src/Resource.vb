@@ -27,7 +27,7 @@ Public Class Resource
     End Enum
 
 
-    Private m_Log1 As New System.Text.StringBuilder
+    Private m_Log As New System.Text.StringBuilder
 
 
     Private m_LabelLookup As DataObjects.LabelLookup
@@ -221,7 +221,7 @@ Public Class Resource
 
     Public ReadOnly Property GetOpLog() As String
         Get
-            Return m_Log1.ToString
+            Return m_Log.ToString
         End Get
     End Property
 
@@ -232,14 +232,14 @@ Public Class Resource
     ''' </summary>
     Public Function CycleCount(ByVal Offset As Integer) As Integer
 
-        Dim bLatch1 As Boolean = True
+        Dim bInRoutine As Boolean = True
         Dim iCycleCount As Integer = 0
         Dim OpCycle As Integer = 0
         Dim OpCount As Integer = 0
 
         ' Offset must be an instruction start traced by ProcessCode. Stepping by oplengthLookup
         ' then lands on the next instruction start.
-        While (isCode(Offset) And bLatch1 = True And Offset < 65535)
+        While (isCode(Offset) And bInRoutine = True And Offset < 65535)
 
             Dim iOpsize As Integer
 
@@ -256,7 +256,7 @@ Public Class Resource
                 ' RTS, RTI, JMP abs and JMP (ind) end the routine. The instruction's cycles are
                 ' already included.
                 Case &H60, &H40, &H4C, &H6C
-                    bLatch1 = False
+                    bInRoutine = False
             End Select
 
             Offset += iOpsize
@@ -556,7 +556,7 @@ Public Class Resource
         End If
 
         If m_bEnableLog Then
-            m_Log1.Append("----------------" & vbCrLf)
+            m_Log.Append("----------------" & vbCrLf)
         End If
         ' When Offset is unchanged, not even the first byte was traced, for example if the start
         ' address was unknown or no longer data.
