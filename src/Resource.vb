@@ -126,12 +126,12 @@ Public Class Resource
             ' A single 16 KB bank is placed at $C000-$FFFF, so the vectors at $FFFA-$FFFF come
             ' from the end of that bank.
             For i = 0 To 16383
-                m_NESMEMORY((49152 + &H0) + i) = m_ROM(&H10 + i)
+                m_NESMEMORY(49152 + i) = m_ROM(&H10 + i)
             Next
         ElseIf oINES.PRGROM = 2 Then 'padd 32kb
             ' Two banks fill $8000-$FFFF.
             For i = 0 To 32767
-                m_NESMEMORY((32768 + &H0) + i) = m_ROM(&H10 + i)
+                m_NESMEMORY(32768 + i) = m_ROM(&H10 + i)
             Next
         End If
 
@@ -304,10 +304,10 @@ Public Class Resource
             iOpsize = oplengthLookup(opcode)
 
             If iOpsize > 0 Then
-                ' The DATA bit is cleared before INSTR and CODE (the +1) are added, so an
+                ' The DATA bit is cleared before INSTR and CODE are added, so an
                 ' instruction start holds INSTR+CODE and no DATA.
                 m_map(Offset) = m_map(Offset) And NOT_DATA
-                m_map(Offset) = m_map(Offset) + DATATYPE.INSTR + 1 'op found.
+                m_map(Offset) = m_map(Offset) + DATATYPE.INSTR + DATATYPE.CODE 'op found.
 
                 'mark operand data
                 For i = 1 To iOpsize - 1
@@ -319,7 +319,7 @@ Public Class Resource
                     m_map(Offset + i) = m_map(Offset + i) And NOT_LABEL
                     ' Adds CODE to the operand byte, after its DATA, INSTR and LABEL bits were
                     ' cleared.
-                    m_map(Offset + i) += 1 'op found.
+                    m_map(Offset + i) += DATATYPE.CODE 'op found.
                 Next
             End If
 
@@ -1035,7 +1035,7 @@ Public Class Resource
 
         If Offset < &H4000 Then Return False
 
-        If (m_map(Offset) And &H10) = &H10 Then
+        If (m_map(Offset) And DATATYPE.INSTR) = DATATYPE.INSTR Then
             Return True
         End If
         Return False
