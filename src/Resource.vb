@@ -234,7 +234,6 @@ Public Class Resource
 
         Dim bInRoutine As Boolean = True
         Dim iCycleCount As Integer = 0
-        Dim OpCycle As Integer = 0
         Dim OpCount As Integer = 0
 
         ' Offset must be an instruction start traced by ProcessCode. Stepping by oplengthLookup
@@ -247,9 +246,7 @@ Public Class Resource
 
             iOpsize = oplengthLookup(opcode)
 
-            OpCycle = opcycleLookup(opcode)
-
-            iCycleCount += OpCycle
+            iCycleCount += opcycleLookup(opcode)
             OpCount += 1
 
             Select Case opcode
@@ -842,8 +839,7 @@ Public Class Resource
                 'write data bytes until the next non data byte
 
                 If isLabel(iOffset) = True Then
-                    Dim a1 As String = "L" & Right("00" & Hex(iOffset >> 8), 2) & Right("00" & Hex(iOffset And &HFF), 2)
-                    sb.Append(a1 & ":" & vbCrLf)
+                    sb.Append("L" & Right("00" & Hex(iOffset >> 8), 2) & Right("00" & Hex(iOffset And &HFF), 2) & ":" & vbCrLf)
                 End If
 
                 ' Writes a run of data bytes, 15 per line. The run ends at the first byte whose
@@ -935,7 +931,6 @@ Public Class Resource
 
         'prints an absolute address, as a label (with offset) where a label is near
 
-        Dim Address As String = ""
         Dim sb As New System.Text.StringBuilder
         sb.Append(" ")
 
@@ -955,8 +950,7 @@ Public Class Resource
                         'label found before address
 
                         offset2 = offset2 - l
-                        Address = "L" & Right("00" & Hex(offset2 >> 8), 2) & Right("00" & Hex(offset2 And &HFF), 2)
-                        sb.Append(Address)
+                        sb.Append("L" & Right("00" & Hex(offset2 >> 8), 2) & Right("00" & Hex(offset2 And &HFF), 2))
 
                         sb.Append("+" & l)
 
@@ -1113,8 +1107,7 @@ Public Class Resource
     Private Function Read16Bit(ByVal Offset As Integer) As Integer
 
         ' Little-endian: the bytes $00, $C0 give $C000. Offset must be at most 65534.
-        Dim Value As Integer = (m_NESMEMORY(Offset + 1) * 256) + m_NESMEMORY(Offset)
-        Return Value
+        Return (m_NESMEMORY(Offset + 1) * 256) + m_NESMEMORY(Offset)
     End Function
 
 
